@@ -111,7 +111,6 @@ Partial Class frmMain
         '
         Me.PlayersBindingSource.DataMember = "Players"
         Me.PlayersBindingSource.DataSource = Me.MafiaDataSet
-        Me.PlayersBindingSource.Sort = "Votee"
         '
         'MafiaDataSet
         '
@@ -753,6 +752,7 @@ Partial Class frmMain
         Me.Text = "Mafia Vote Counter"
         CType(Me.PlayersBindingSource, System.ComponentModel.ISupportInitialize).EndInit()
         CType(Me.MafiaDataSet, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.PlayersBindingSource.Sort = "Votee"
         CType(Me.gridPlayers, System.ComponentModel.ISupportInitialize).EndInit()
         Me.MenuStrip1.ResumeLayout(False)
         Me.MenuStrip1.PerformLayout()
