@@ -877,7 +877,7 @@ Public Class frmMain
             regkey = Registry.CurrentUser.OpenSubKey("SOFTWARE\MafiaVC", True)
             regkey.SetValue(KeyName, Value)
             regkey.Flush()
-            regkey.Close()
+            ' Left open: under Mono, closing this key also closes frmMain_Load's key to the same place.
 
         Catch ex As Exception
             MsgBox("Problem updating registry" & ex.ToString, vbCritical)
