@@ -8,6 +8,7 @@ namespace Mafia {
     public partial class LinksHandler : PhoneApplicationPage {
         private bool close;
         public LinksHandler() {
+            InitializeComponent();
         }
 
         protected override void OnNavigatedTo(NavigationEventArgs e) {
