@@ -261,18 +261,15 @@ Namespace Mafia.MafiaDataSetTableAdapters
             Dim count As Integer = 0
             Dim gone As DataViewRowState = DataViewRowState.Deleted Or DataViewRowState.ModifiedOriginal
             Dim current As DataViewRowState = DataViewRowState.Added Or DataViewRowState.ModifiedCurrent
-            For Each row As DataRow In dataSet.Players.Select("", "", gone)
-                count += PlayersTableAdapter.DeletePlayer(row("Votee", DataRowVersion.Original))
-            Next
-            For Each row As DataRow In dataSet.Proxy.Select("", "", gone)
-                count += ProxyTableAdapter.DeletePlayer(row("Votee", DataRowVersion.Original))
-            Next
-            For Each row As DataRow In dataSet.Players.Select("", "", current)
-                count += PlayersTableAdapter.AddPlayer(row("Votee"), row("Voter"), row("VoteQuantity"), row("VotedBy"))
-            Next
-            For Each row As DataRow In dataSet.Proxy.Select("", "", current)
-                count += ProxyTableAdapter.AddPlayer(row("Votee"))
-                count += ProxyTableAdapter.SetProxy(row("Proxy"), row("Votee"))
+            For Each table As DataTable In New DataTable() {dataSet.Players, dataSet.Proxy}
+                For Each row As DataRow In table.Select("", "", gone)
+                    count += NonQuery("DELETE FROM " & table.TableName & " WHERE Votee = @p0", row("Votee", DataRowVersion.Original))
+                Next
+                Dim columns As String = String.Join(", ", table.Columns.Cast(Of DataColumn)().Select(Function(c) c.ColumnName))
+                Dim values As String = String.Join(", ", table.Columns.Cast(Of DataColumn)().Select(Function(c) "@p" & c.Ordinal))
+                For Each row As DataRow In table.Select("", "", current)
+                    count += NonQuery("INSERT INTO " & table.TableName & " (" & columns & ") VALUES (" & values & ")", row.ItemArray)
+                Next
             Next
             dataSet.AcceptChanges()
             Return count

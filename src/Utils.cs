@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.IO.IsolatedStorage;
-using System.Linq;
 using System.Windows;
 using System.Windows.Input;
 using System.Xml.Linq;

@@ -17,7 +17,6 @@ Namespace System.Data.SqlServerCe
     End Class
 
     Public Class SqlCeConnection
-        Implements IDisposable
 
         Friend Inner As SqliteConnection
 
@@ -40,13 +39,6 @@ Namespace System.Data.SqlServerCe
             End Get
         End Property
 
-        Public ReadOnly Property State As ConnectionState
-            Get
-                If Inner Is Nothing Then Return ConnectionState.Closed
-                Return Inner.State
-            End Get
-        End Property
-
         Public Sub Open()
             Dim path As String = DataSource
             If Not File.Exists(path) Then
@@ -59,10 +51,6 @@ Namespace System.Data.SqlServerCe
         Public Sub Close()
             If Inner IsNot Nothing Then Inner.Close()
             Inner = Nothing
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Close()
         End Sub
     End Class
 
@@ -77,7 +65,6 @@ Namespace System.Data.SqlServerCe
     End Class
 
     Public Class SqlCeCommand
-        Implements IDisposable
 
         Public Sub New(ByVal commandText As String, ByVal connection As SqlCeConnection)
             Me.CommandText = commandText
@@ -107,9 +94,6 @@ Namespace System.Data.SqlServerCe
                 Return command.ExecuteScalar()
             End Using
         End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-        End Sub
     End Class
 
     Public Class SqlCeDataAdapter
