@@ -49,7 +49,8 @@ namespace Mafia
             RootFrame.Navigated += CompleteInitializePhoneApplication;
             RootFrame.NavigationFailed += RootFrame_NavigationFailed;
 
-            // Launches through the app's own protocol (the chat's [url] links) go to LinksHandler.
+            // Launches through the app's own protocol, and the chat's [url] links tapped in the
+            // app, go to LinksHandler.
             RootFrame.UriMapper = new ProtocolUriMapper();
 
             phoneApplicationInitialized = true;
@@ -64,15 +65,22 @@ namespace Mafia
         }
     }
 
-    // Maps "/Protocol?encodedLaunchUri=brimerex-mafia%3A…" to "/LinksHandler.xaml?uri=brimerex-mafia%3A…".
-    // The launch URI stays encoded, so LinksHandler's query string gives it back whole, scheme first.
+    // Maps the system's launch "/Protocol?encodedLaunchUri=brimerex-mafia%3A…", and a chat link
+    // "brimerex-mafia:…" tapped inside the app, to "/LinksHandler.xaml?uri=brimerex-mafia%3A…".
+    // The launch URI stays encoded and the tapped one is escaped, so LinksHandler's query string
+    // gives either back whole, scheme first.
     public class ProtocolUriMapper : UriMapperBase
     {
         private const string LaunchUriParameter = "encodedLaunchUri=";
+        private const string Scheme = "brimerex-mafia:";
 
         public override Uri MapUri(Uri uri)
         {
             string address = uri.OriginalString;
+            if (address.StartsWith(Scheme, StringComparison.OrdinalIgnoreCase))
+            {
+                return new Uri("/LinksHandler.xaml?uri=" + Uri.EscapeDataString(address), UriKind.Relative);
+            }
             int start = address.IndexOf(LaunchUriParameter, StringComparison.Ordinal);
             if (address.StartsWith("/Protocol") && start >= 0)
             {

@@ -27,7 +27,8 @@ namespace Mafia
         private readonly Dictionary<string, string> post;
         private bool withProgress;
 
-        // Raised on the UI thread with RESULT_OK and the answer, or with an error result and null.
+        // Raised on the UI thread with RESULT_OK and the answer, or with an error result and null,
+        // for the handlers subscribed for that start(); they are dropped then, so each runs once.
         public event Action<int, XDocument> OnFinish;
 
         public DataLoader(string url)
@@ -131,9 +132,11 @@ namespace Mafia
                 {
                     setProgress(-1);
                 }
-                if (OnFinish != null)
+                Action<int, XDocument> handlers = OnFinish;
+                OnFinish = null;
+                if (handlers != null)
                 {
-                    OnFinish(result, xDoc);
+                    handlers(result, xDoc);
                 }
             });
         }

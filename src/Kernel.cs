@@ -165,7 +165,7 @@ public class Kernel
     {
         if (websocket == null || websocket.State != WebSocketState.Open)
         {
-            websocket = new WebSocket("ws://velmeza.ru:8047/mafia", "", null, null, "", "", WebSocketVersion.None);
+            websocket = new WebSocket("ws://velmeza.ru:8047/mafia", "", (List<KeyValuePair<string, string>>)null, null, "", "", WebSocketVersion.None);
             websocket.Opened += websocket_Opened;
             websocket.Error += websocket_Error;
             websocket.Closed += websocket_Closed;
