@@ -131,8 +131,8 @@ Public Class frmMain
             ' Every refresh empties the post, so a post has to be generated again after any
             ' change.
             txtPost.Clear()
-            lbVotee.SelectedIndex = intVoteeIndex
-            lbVoter.SelectedIndex = intVoterIndex
+            lbVotee.SelectedIndex = Math.Min(intVoteeIndex, lbVotee.Items.Count - 1)
+            lbVoter.SelectedIndex = Math.Min(intVoterIndex, lbVoter.Items.Count - 1)
         Catch ex As Exception
             MsgBox("There was a problem refreshing the data, please close the application and reopen it." & vbNewLine & ex.ToString, vbCritical)
         End Try

@@ -5,13 +5,16 @@ Public Class MenuTests
     <Fact>
     Public Sub NewGameEmptiesBothTablesWhenAgreed()
         Dim form As frmMain = StartWith("Alice", "Bob")
-        Using New Replies(MsgBoxResult.No)
+        Choose(form, "Bob", "Bob")
+        Using replies As New Replies(MsgBoxResult.No)
             form.NewGameToolStripMenuItem.PerformClick()
+            Assert.Equal({"Are you sure you start a new game?"}, replies.Messages)
         End Using
         Assert.Equal(2, Players(form).Length)
 
-        Using New Replies(MsgBoxResult.Yes)
+        Using replies As New Replies(MsgBoxResult.Yes)
             form.NewGameToolStripMenuItem.PerformClick()
+            Assert.Equal({"Are you sure you start a new game?"}, replies.Messages)
         End Using
         Assert.Empty(Players(form))
         Assert.Equal(0, form.MafiaDataSet.Proxy.Rows.Count)

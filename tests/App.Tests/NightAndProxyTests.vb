@@ -71,9 +71,10 @@ Public Class NightAndProxyTests
         Using replies As New Replies(MsgBoxResult.Yes, MsgBoxResult.Yes)
             form.lbVotee.SelectedIndex = form.lbVotee.FindStringExact("Carol")
             form.btnKillPlayer.PerformClick()
-            Assert.Equal("Do you want to remove this all votes proxied to this player?", replies.Messages(1))
+            Assert.Equal({"Do you really want to delete Carol?", "Do you want to remove this all votes proxied to this player?"}, replies.Messages)
         End Using
         Assert.Equal({"Alice", "Bob"}, Players(form))
+        Assert.Equal(2, form.gridPlayers.Rows.Count)
         Assert.Equal("", Proxy(form, "Alice"))
         form.Close()
     End Sub
