@@ -233,7 +233,8 @@ Public Class frmMain
                 ret = MsgBox("We have a lynch. Player " & lbVotee.Text & " is at L-" & StrLRemaining.ToString & ". Would you like to kill this player now?", MsgBoxStyle.YesNo, "Lynch Status")
                 If ret = MsgBoxResult.Yes Then
                     strLynchedPlayer = lbVotee.Text
-                    KillPlayer(strLynchedPlayer)
+                    ' A delete declined in KillPlayer counts as a declined lynch.
+                    If Not KillPlayer(strLynchedPlayer) Then ret = MsgBoxResult.No
                 End If
             End If
         Else
@@ -487,7 +488,7 @@ Public Class frmMain
 
                 Dim colNumbers As New Collection
                 Dim NumberArray(6) As Integer
-                Randomize(3.14)
+                Randomize()
 
                 For intCounter As Integer = 1 To 7
                     colNumbers.Add(intCounter)
@@ -500,7 +501,7 @@ Public Class frmMain
                     intRnd = RandomInteger(1, colNumbers.Count)
                     NumberArray(intCounter) = CType(colNumbers(intRnd), Integer)
 
-                    colNumbers.Remove(intCounter2)
+                    colNumbers.Remove(intRnd)
                     txtRandomizeStatus.AppendText(NumberArray(intCounter).ToString)
                     intCounter2 = intCounter2 + 1
                 Next
@@ -632,7 +633,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub KillPlayer(ByVal strPlayerName As String)
+    Private Function KillPlayer(ByVal strPlayerName As String) As Boolean
 
         Dim strRet As String = ""
         Dim confirm As MsgBoxResult = MsgBox("Do you really want to delete " & strPlayerName & "?", vbYesNo, "Confirm Delete")
@@ -692,7 +693,8 @@ Public Class frmMain
 
             RefreshDataset()
         End If
-    End Sub
+        Return confirm = MsgBoxResult.Yes
+    End Function
 
     Private Sub GoToNight(ByVal confirm As Boolean)
 
@@ -797,19 +799,19 @@ Public Class frmMain
                         mafiaTableAdapter.UpdateVote(CDbl(voteCounter) - 1, strMessage, NewVotee)
                     End If
                 End If
+                ' Once the vote is off, the voter's recorded target is cleared. In the vote path,
+                ' btnVote records the new target afterwards.
+                mafiaTableAdapter.AddVotedFor("", Voter)
+
+                If fromVoteButton = True Then
+                    statusLabel.Text = OldVotee & "'s vote by " & Voter & " has been removed."
+                Else
+                    statusLabel.Text = NewVotee & "'s vote by " & Voter & " has been removed."
+                End If
 
             Else
                 MsgBox("Please choose a correct Voter for that Votee", MsgBoxStyle.Exclamation, "Error with Unvote")
             End If
-        End If
-        ' This runs on every path and clears the voter's recorded target. In the vote path,
-        ' btnVote records the new target afterwards.
-        mafiaTableAdapter.AddVotedFor("", Voter)
-
-        If fromVoteButton = True Then
-            statusLabel.Text = OldVotee & "'s vote by " & Voter & " has been removed."
-        Else
-            statusLabel.Text = NewVotee & "'s vote by " & Voter & " has been removed."
         End If
 
         RefreshDataset()

@@ -66,4 +66,17 @@ Public Class PlayerTests
         Assert.Equal(4, form.MafiaDataSet.Proxy.Rows.Count)
         form.Close()
     End Sub
+
+    <Fact>
+    Public Sub RandomizingASevenPlayerGameNumbersEachPlayerOnce()
+        Dim form As frmMain = StartWith("Alice", "Bob", "Carol", "Dave", "Eve", "Frank", "Grace")
+        form.tabMain.SelectedTab = form.tabSetup
+        form.rbC9.Checked = True
+        form.btnRandomize.Enabled = True
+        form.btnRandomize.Visible = True
+        form.btnRandomize.PerformClick()
+        Dim numbers As String = form.txtRandomizeStatus.Text.Substring(form.txtRandomizeStatus.Text.Length - 7)
+        Assert.Equal("1234567", String.Concat(numbers.OrderBy(Function(c) c)))
+        form.Close()
+    End Sub
 End Class

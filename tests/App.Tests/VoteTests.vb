@@ -37,6 +37,14 @@ Public Class VoteTests
         Assert.Equal(3, Row(form, "Bob")("VoteQuantity"))
 
         Choose(form, "Bob", "Alice") : form.btnVote.PerformClick()
+        Using replies As New Replies(MsgBoxResult.Yes, MsgBoxResult.No)
+            Choose(form, "Carol", "Bob") : form.btnVote.PerformClick()
+            Assert.Equal({"We have a lynch. Player Bob is at L-0. Would you like to kill this player now?", "Do you really want to delete Bob?"}, replies.Messages)
+        End Using
+        Assert.Equal(4, Players(form).Length)
+        Assert.Equal(3, Row(form, "Bob")("VoteQuantity"))
+        Assert.Equal("Carol's vote on Bob has been added.", form.statusLabel.Text)
+
         Using replies As New Replies(MsgBoxResult.Yes, MsgBoxResult.Yes)
             Choose(form, "Alice", "Bob") : form.btnVote.PerformClick()
             Assert.Equal(2, replies.Messages.Count)
@@ -89,6 +97,8 @@ Public Class VoteTests
             Assert.Equal({"Cannot unvote as there are no votes on current player", "Please choose a correct Voter for that Votee"}, replies.Messages)
         End Using
         Assert.Equal(1, Row(form, "Bob")("VoteQuantity"))
+        Assert.Equal("Bob", Row(form, "Alice")("Voter"))
+        Assert.Equal("Alice's vote on Bob has been added.", form.statusLabel.Text)
         form.Close()
     End Sub
 End Class
