@@ -241,7 +241,7 @@ namespace Mafia {
                         post.Add("number", code.Text);
                         post.Add("hash", captchaHash);
 
-                        var regDataLoader = new DataLoader("http://wap.chatsite.example/registration.php", post);
+                        var regDataLoader = new DataLoader("https://wap.chatsite.example/registration.php", post);
                         regDataLoader.showProgress();
                         regDataLoader.OnFinish += (int result, XDocument xDoc) => {
                             if (result == 0) {
@@ -280,7 +280,7 @@ namespace Mafia {
         }
 
         private void authorize(Dictionary<string, string> post) {
-            var authDataLoader = new DataLoader("http://wap.chatsite.example/auth.php", post);
+            var authDataLoader = new DataLoader("https://wap.chatsite.example/auth.php", post);
             authDataLoader.showProgress();
             authDataLoader.OnFinish += (int result, XDocument xDoc) => {
                 if (result == 0) {

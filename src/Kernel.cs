@@ -107,10 +107,10 @@ public class Kernel
         Dictionary<string, string> post = new Dictionary<string, string>();
         post.Add("id", uid);
         post.Add("ps", password);
-        DataLoader loader = new DataLoader("http://wap.velmeza.ru/auth.php", post);
+        DataLoader loader = new DataLoader("https://wap.velmeza.ru/auth.php", post);
         loader.OnFinish += (result, xDoc) =>
         {
-            if ((string)xDoc.Element("data").Element("error").Attribute("code") == "0")
+            if (result == 0 && (string)xDoc.Element("data").Element("error").Attribute("code") == "0")
             {
                 sid = (string)xDoc.Element("data").Element("SID");
                 login = (string)xDoc.Element("data").Element("user");
@@ -118,10 +118,11 @@ public class Kernel
                 authenticated = true;
                 onFinish(result, xDoc);
             }
-
-            if (!authenticated)
+            else
             {
-                setNotAuthenticated();
+                // Refused or unreachable: the session was dropped above, so the user logs in anew.
+                isNowRevalidating = false;
+                this.stop();
             }
         };
         loader.start();
@@ -165,7 +166,13 @@ public class Kernel
     {
         if (websocket == null || websocket.State != WebSocketState.Open)
         {
-            websocket = new WebSocket("ws://velmeza.ru:8047/mafia", "", (List<KeyValuePair<string, string>>)null, null, "", "", WebSocketVersion.None);
+            if (websocket != null)
+            {
+                // The socket being replaced may still connect: it must neither log in nor deliver messages.
+                websocket.Opened -= websocket_Opened;
+                websocket.MessageReceived -= websocket_MessageReceived;
+            }
+            websocket = new WebSocket("wss://velmeza.ru:8047/mafia", "", (List<KeyValuePair<string, string>>)null, null, "", "", WebSocketVersion.None);
             websocket.Opened += websocket_Opened;
             websocket.Error += websocket_Error;
             websocket.Closed += websocket_Closed;
@@ -252,7 +259,11 @@ public class Kernel
                     }
                 }
                 ChatMessage cm = new ChatMessage(messageId, avatarUrl, fromnick, from, Math.Abs(Convert.ToInt64(toid)), to, messageTime, (tonick) + (string)json["text"]);
-                messagesQueue.Add(cm);
+                // This runs on the socket's thread, the other uses of the queue on the UI thread.
+                lock (messagesQueue)
+                {
+                    messagesQueue.Add(cm);
+                }
             }
         }
         else if ((string)json["type"] == "reload")
@@ -296,7 +307,10 @@ public class Kernel
         firstMessageId = long.MaxValue;
         if (messagesQueue != null)
         {
-            messagesQueue.Clear();
+            lock (messagesQueue)
+            {
+                messagesQueue.Clear();
+            }
         }
         refreshChat(false, "http://wap.chat.velmeza.ru/chat.php?rm=" + roomId + "&startId=" + lastMessageId + "&mLimit=30&");
     }
@@ -321,7 +335,10 @@ public class Kernel
         post.Add("startId", System.Convert.ToString(lastMessageId));
         requestPost(true, "http://wap.chat.velmeza.ru/chat.php", post, (result, xDoc) =>
         {
-            parseMessages(xDoc, Utils.GetCurrentUnixTime());
+            if (result == 0)
+            {
+                parseMessages(xDoc, Utils.GetCurrentUnixTime());
+            }
             onFinish(result, xDoc);
         });
     }
@@ -335,7 +352,10 @@ public class Kernel
 
         requestGet(progress, url, (result, xDoc) =>
         {
-            parseMessages(xDoc, Utils.GetCurrentUnixTime());
+            if (result == 0)
+            {
+                parseMessages(xDoc, Utils.GetCurrentUnixTime());
+            }
         });
     }
 
@@ -377,7 +397,7 @@ public class Kernel
                 long toid = System.Convert.ToInt64((string)message.Attribute("to"));
                 bool isPrivateMessage = toid > 0;
                 string tonick = "";
-                if (toid != 0)
+                if (toid != 0 && users.ContainsKey(System.Convert.ToString(Math.Abs(toid))))
                 {
                     tonick = "[B]" + users[System.Convert.ToString(Math.Abs(toid))] + "[/B], ";
                 }
@@ -400,7 +420,10 @@ public class Kernel
                     firstMessageId = messageId;
                 }
                 ChatMessage cm = new ChatMessage(messageId, avatarUrl, fromnick, from, Math.Abs(toid), isPrivateMessage, messageTime, tonick + (string)message);
-                messagesQueue.Add(cm);
+                lock (messagesQueue)
+                {
+                    messagesQueue.Add(cm);
+                }
             }
         }
 
@@ -465,6 +488,11 @@ public class Kernel
                         request(loader, onFinish, attempt + 1);
                     });
                 }
+            }
+            else
+            {
+                // A network or XML error goes to the caller, which checks the result.
+                onFinish(result, xDoc);
             }
 
             if (!authenticated)
@@ -531,12 +559,15 @@ public class Kernel
 
     public List<ChatMessage> getMessagesQueue()
     {
-        List<ChatMessage> copy = new List<ChatMessage>(messagesQueue);
-        if (messagesQueue != null)
+        lock (messagesQueue)
         {
-            messagesQueue.Clear();
+            List<ChatMessage> copy = new List<ChatMessage>(messagesQueue);
+            if (messagesQueue != null)
+            {
+                messagesQueue.Clear();
+            }
+            return copy;
         }
-        return copy;
     }
 
     public long getLastMessageId()

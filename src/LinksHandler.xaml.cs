@@ -12,11 +12,12 @@ namespace Mafia {
         }
 
         protected override void OnNavigatedTo(NavigationEventArgs e) {
+            var openedPage = false;
             if (!close && NavigationContext.QueryString.ContainsKey("uri")) {
                 var url = NavigationContext.QueryString["uri"];
 
                 url = url.Substring(15);
-                if (!url.StartsWith("http://")) {
+                if (!url.StartsWith("http://") && !url.StartsWith("https://")) {
                     var prefix = "http://wap.chat.chatsite.example";
                     if(!url.StartsWith("/")) {
                         prefix += "/";
@@ -31,6 +32,7 @@ namespace Mafia {
                     Match userLink;
                     if (q != null && (userLink = Regex.Match(q, "uid=(\\d+)")).Success) {
                         NavigationService.Navigate(new Uri("/UserInfo.xaml?uid=" + userLink.Groups[1].Value, UriKind.Relative));
+                        openedPage = true;
                     }
                 } else if (uri.Host == "wap.chat.chatsite.example" && uri.AbsolutePath.StartsWith("/chat.php") && uri.Query.Contains("mafia=1")) {
                     var q = uri.Query;
@@ -47,7 +49,8 @@ namespace Mafia {
             close = true;
             base.OnNavigatedTo(e);
 
-            if (close && NavigationService.CanGoBack) {
+            // After a profile was opened, this page goes back only when the user returns to it.
+            if (close && !openedPage && NavigationService.CanGoBack) {
                 NavigationService.GoBack();
             }
         }

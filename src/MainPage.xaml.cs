@@ -100,6 +100,9 @@ namespace Mafia
         private double initialPosition;
         private string timeOfDay = "";
         private bool _viewMoved;
+        // The taps on the alert icon and the role text that the last chat refresh set.
+        private MouseButtonEventHandler alertHandler;
+        private MouseButtonEventHandler roleHandler;
 
         public MainPage()
         {
@@ -226,6 +229,10 @@ namespace Mafia
                 {
                     this.kernel.requestGet(false, "http://wap.gamesite.example/index.php", delegate(int result, XDocument xDoc)
                     {
+                        if (result != 0)
+                        {
+                            return;
+                        }
                         int feeds = Utils.parseInt(xDoc, "feed", 0);
                         if (feeds > 0)
                         {
@@ -373,7 +380,10 @@ namespace Mafia
                     this.warningMessage.Visibility = System.Windows.Visibility.Visible;
                 }
 
-                MouseButtonEventHandler handler = null;
+                if (alertHandler != null)
+                {
+                    this.alertImage.RemoveHandler(Image.MouseLeftButtonUpEvent, alertHandler);
+                }
                 XElement alerts = xDoc.Element("data").Element("alerts");
                 if (alerts == null || !alerts.HasElements)
                 {
@@ -381,7 +391,7 @@ namespace Mafia
                 }
                 else
                 {
-                    this.alertImage.AddHandler(Image.MouseLeftButtonUpEvent, handler = delegate(object sender, MouseButtonEventArgs e)
+                    this.alertImage.AddHandler(Image.MouseLeftButtonUpEvent, alertHandler = delegate(object sender, MouseButtonEventArgs e)
                     {
                         string message = "";
                         foreach (XElement item in alerts.Elements("alert"))
@@ -536,9 +546,13 @@ namespace Mafia
                                 this.role.Text = (string)element2;
                                 this.kernel.setBad((string)element2.Attribute("bad") == "true");
                                 string rId = (string)element2.Attribute("id");
+                                if (roleHandler != null)
+                                {
+                                    this.role.RemoveHandler(TextBlock.MouseLeftButtonUpEvent, roleHandler);
+                                }
                                 if (rId != null)
                                 {
-                                    this.role.AddHandler(TextBlock.MouseLeftButtonUpEvent, new MouseButtonEventHandler(delegate(object sender, MouseButtonEventArgs e)
+                                    this.role.AddHandler(TextBlock.MouseLeftButtonUpEvent, roleHandler = new MouseButtonEventHandler(delegate(object sender, MouseButtonEventArgs e)
                                     {
                                         NavigationService.Navigate(new System.Uri("/RulesView.xaml?module=" + moduleName + "&role=" + rId, System.UriKind.Relative));
                                     }), false);
@@ -702,6 +716,10 @@ namespace Mafia
         {
             this.kernel.requestGet(false, "http://wap.gamesite.example/whowhere.php?section=2", delegate(int result, XDocument xDoc)
             {
+                if (result != 0)
+                {
+                    return;
+                }
                 this.roomsListBlock.Children.Clear();
 
                 XElement rooms = xDoc.Element("data").Element("rooms");
@@ -1011,7 +1029,7 @@ namespace Mafia
             TextBox textBox = new TextBox();
             textBox.Text = message;
             textBox.Text = textBox.Text.Insert(cursorPosition, smile);
-            textBox.SelectionStart = cursorPosition + smile.Length + 2;
+            textBox.SelectionStart = cursorPosition + smile.Length;
             textBox.Height = 150;
             textBox.SetValue(Grid.RowProperty, 0);
             textBox.SetValue(Grid.ColumnProperty, 0);

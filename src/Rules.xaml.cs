@@ -52,6 +52,8 @@ namespace Mafia
             {
                 NavigationService.Navigate(new Uri("/RulesView.xaml?module=" + itemData.Module, UriKind.Relative));
             }
+            // Cleared, so that the same rule can be tapped again on the way back.
+            MyListBox.SelectedItem = null;
         }
 
         private void LayoutRoot_Loaded(object sender, RoutedEventArgs e)

@@ -33,7 +33,7 @@ namespace System.Windows.Controls
         private static void RichTextPropertyChanged(DependencyObject dependencyObject, DependencyPropertyChangedEventArgs dependencyPropertyChangedEventArgs)
         {
             
-            string txt = ((string)dependencyPropertyChangedEventArgs.NewValue);
+            string txt = ((string)dependencyPropertyChangedEventArgs.NewValue) ?? "";
             txt = txt.Replace("&", "&amp;");
             txt = txt.Replace("<", "&lt;");
             txt = txt.Replace(">", "&gt;");
