@@ -191,18 +191,17 @@ Public Class frmMain
                     End If
 
                     'unvote and then vote
-                    '3 variables so Votee, Voter and numbercount aren't messed up
-                    Dim numbercount3 As String = lbVoter.Text
-                    Dim numbercount2 As String = lbVoter.Items(i)
-                    Dim numbercount1 As String = lbVotee.Text
+                    'saved so Votee and Voter aren't messed up
+                    Dim strSavedVoter As String = lbVoter.Text
+                    Dim strSavedVotee As String = lbVotee.Text
 
                     ' Unvote refreshes the dataset, which clears lbVoter and walks lbVotee's
                     ' selection. The selected names were therefore saved first and are written
                     ' back on the next lines.
                     Unvote(lbVotee.Text, lbVoter.Items(i), lbVoter.Text, True)
 
-                    lbVoter.Text = numbercount3
-                    lbVotee.Text = numbercount1
+                    lbVoter.Text = strSavedVoter
+                    lbVotee.Text = strSavedVotee
 
                     'Update VotedBy variable
                     votedbythis = mafiaTableAdapter.GetVotedBy(lbVotee.Text)
@@ -230,7 +229,7 @@ Public Class frmMain
             ' offers the kill.
             Dim StrLRemaining As String = CDbl(StrLynch) - (CDbl(quant) + 1)
             If CDbl(StrLRemaining) <= 0 Then
-                ret = MsgBox("We have a lynch. Player " & lbVotee.Text & " is at L-" & StrLRemaining.ToString & ". Would you like to kill this player now?", MsgBoxStyle.YesNo, "Lynch Status")
+                ret = MsgBox("We have a lynch. Player " & lbVotee.Text & " is at L-" & StrLRemaining & ". Would you like to kill this player now?", MsgBoxStyle.YesNo, "Lynch Status")
                 If ret = MsgBoxResult.Yes Then
                     strLynchedPlayer = lbVotee.Text
                     ' A delete declined in KillPlayer counts as a declined lynch.
@@ -277,7 +276,6 @@ Public Class frmMain
         ' can show a different threshold from the lynch prompt while that entry exists. With 8
         ' entries including "Night", 7 players count, so Int(3.5) + 1 = 4.
         Dim intVoteLimit As Integer = Int(intTotalNumPlayers / 2) + 1
-        Dim strVoteLimit As String = intVoteLimit.ToString
 
         Dim strLynchDistance As String 'L-3, L-2, L-1 or L-0
         Dim strVoted As String
@@ -356,7 +354,7 @@ Public Class frmMain
                     End If
                     ' L-distance is the threshold minus current votes. For example, a limit of 4
                     ' and 3 votes gives "(L-1)".
-                    strLynchDistance = CType(CDbl(strVoteLimit) - CDbl(intQuant), String)
+                    strLynchDistance = CType(intVoteLimit - CDbl(intQuant), String)
                     ' Each line reads "[b]name[/b] - votes - voter, voter - (L-n)".
                     strLineText = "[b]" & votee & "[/b]" & " - " & intQuant & " - " & strVoted & " - (L-" & strLynchDistance & ")" & vbNewLine
                     txtPost.AppendText(strLineText)
@@ -386,10 +384,9 @@ Public Class frmMain
                 For i As Integer = 0 To ProxyData.GetUpperBound(0)
                     'Create a copy of the array for comparison
                     Dim strCompare() As String = aryProxyPlayerTable.ToArray
-                    Dim refVal As String = "*"
                     'trim all players in just proxy array
                     For a As Integer = 0 To strCompare.GetLength(0) - 1
-                        If strCompare(a) <> "" Then strCompare(a) = strCompare(a).Trim(refVal.ToCharArray)
+                        If strCompare(a) <> "" Then strCompare(a) = strCompare(a).Trim("*"c)
 
                     Next
                     'If player is proxied add to list
@@ -497,13 +494,11 @@ Public Class frmMain
 
                 Dim intRnd As Integer
                 For intCounter As Integer = 0 To 6
-                    Dim intCounter2 As Integer = 1
                     intRnd = RandomInteger(1, colNumbers.Count)
                     NumberArray(intCounter) = CType(colNumbers(intRnd), Integer)
 
                     colNumbers.Remove(intRnd)
                     txtRandomizeStatus.AppendText(NumberArray(intCounter).ToString)
-                    intCounter2 = intCounter2 + 1
                 Next
 
 
@@ -560,11 +555,6 @@ Public Class frmMain
             btnProxy.Visible = False
             btnUnproxy.Visible = False
 
-            Dim pncV As Point = btnProxy.Location
-            Dim pncUV As Point = btnUnproxy.Location
-            Dim pcnClV As Point
-            Dim pcnVote As Point = btnVote.Location
-            pcnClV = btnUnvote.Location
             btnClearProxies.Enabled = False
 
             tabGrids.TabPages.Remove(tabProxies)
@@ -640,9 +630,6 @@ Public Class frmMain
         If confirm = MsgBoxResult.Yes Then
             Dim strVoteQuant As String
             Dim strVotedArray() As String
-            Dim intArrayLength As Integer
-            Dim strNewVote As String
-            Dim i As Integer
 
             ' Before the player is deleted, their vote is taken off every votee's list and that
             ' votee's count drops by one. Otherwise deleted names would keep counting toward a
@@ -661,7 +648,6 @@ Public Class frmMain
                             mafiaTableAdapter.ChangeVoteQuantity(0, NewCountPosition)
                         Else
                             mafiaTableAdapter.ClearVotedBy(NewCountPosition)
-                            intArrayLength = strVotedArray.GetLength(0)
                             strRet = ""
                             For Each player As String In strVotedArray
                                 If player <> strPlayerName And player <> "" Then
@@ -780,8 +766,6 @@ Public Class frmMain
                     Else
                         mafiaTableAdapter.ClearVotedBy(NewVotee)
                     End If
-                    Dim ElementLength As Integer = VotedBy.GetLength(0)
-
                     For Each player In VotedBy
                         ' The list is rebuilt without the voter and without blank entries, and the
                         ' count drops by one.
