@@ -263,7 +263,7 @@ Public Class frmMain
         Dim scount As String = ""
         Dim ts As Integer = 1
         Dim p As Integer = 1
-        Dim strProxyPlayerProxied As String = ""
+        Dim strNotVoting As String = ""
         Dim intNumProxies As Integer = CType(ProxyTableAdapter.GetNumProxies, Integer)
         ' VB array bounds are inclusive, so this holds GetNumProxies + 1 slots. Slots that no
         ' proxied vote fills stay Nothing.
@@ -295,7 +295,7 @@ Public Class frmMain
 
             For Each votee As String In lbVoter.Items
 
-                Dim intQuant As String = CType(mafiaTableAdapter.GetVoteQuantity(votee), String)
+                Dim strQuant As String = CType(mafiaTableAdapter.GetVoteQuantity(votee), String)
 
 
                 Dim strVotedFor As String = mafiaTableAdapter.GetVotedFor(votee) 'makes sure you don't add back to defeated
@@ -304,15 +304,15 @@ Public Class frmMain
                 ' is skipped. p marks the last item so it gets no trailing separator.
                 If strVotedFor = "" AndAlso votee <> "Night" Then
                     If p <> lbVoter.Items.Count Then
-                        strProxyPlayerProxied &= votee & ", "
+                        strNotVoting &= votee & ", "
                     Else
-                        strProxyPlayerProxied &= votee
+                        strNotVoting &= votee
                     End If
                 End If
 
 
                 ' Only players with at least one vote get a line in the post.
-                If intQuant <> "0" Then
+                If strQuant <> "0" Then
                     strVoted = mafiaTableAdapter.GetVotedBy(votee)
                     If chkProxyVoting.Checked = True Then
                         VotedArray = strVoted.Split(",")
@@ -354,9 +354,9 @@ Public Class frmMain
                     End If
                     ' L-distance is the threshold minus current votes. For example, a limit of 4
                     ' and 3 votes gives "(L-1)".
-                    strLynchDistance = CType(intVoteLimit - CDbl(intQuant), String)
+                    strLynchDistance = CType(intVoteLimit - CDbl(strQuant), String)
                     ' Each line reads "[b]name[/b] - votes - voter, voter - (L-n)".
-                    strLineText = "[b]" & votee & "[/b]" & " - " & intQuant & " - " & strVoted & " - (L-" & strLynchDistance & ")" & vbNewLine
+                    strLineText = "[b]" & votee & "[/b]" & " - " & strQuant & " - " & strVoted & " - (L-" & strLynchDistance & ")" & vbNewLine
                     txtPost.AppendText(strLineText)
 
                 End If
@@ -365,13 +365,13 @@ Public Class frmMain
 
 
             'p counter to show not voting players
-            If strProxyPlayerProxied.EndsWith(", ") Then
-                strProxyPlayerProxied = strProxyPlayerProxied.Remove(strProxyPlayerProxied.Length - 2, 2)
+            If strNotVoting.EndsWith(", ") Then
+                strNotVoting = strNotVoting.Remove(strNotVoting.Length - 2, 2)
             End If
-            If strProxyPlayerProxied = "" Then
-                strProxyPlayerProxied = "[i]None[/i]"
+            If strNotVoting = "" Then
+                strNotVoting = "[i]None[/i]"
             End If
-            txtPost.AppendText(vbNewLine & "Players not voting: " & strProxyPlayerProxied)
+            txtPost.AppendText(vbNewLine & "Players not voting: " & strNotVoting)
 
             If chkProxyVoting.Checked = True Then
                 txtPost.AppendText(vbNewLine & vbNewLine & "[i]Current Proxy List[/i]")
@@ -575,25 +575,25 @@ Public Class frmMain
 
     Private Sub btnUnproxy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUnproxy.Click
         Try
-            Dim instring As String
-            Dim outstring As String
-            Dim proxystring As String
+            Dim strPlayer As String
+            Dim strSelectedProxy As String
+            Dim strCurrentProxy As String
             Dim proxyMsg As MsgBoxResult
 
-            instring = lbVotee.Text
-            outstring = lbVoter.Text
-            proxystring = ProxyTableAdapter.GetProxy(instring)
+            strPlayer = lbVotee.Text
+            strSelectedProxy = lbVoter.Text
+            strCurrentProxy = ProxyTableAdapter.GetProxy(strPlayer)
 
             ' The proxy is cleared outright only when the selected voter matches the current
             ' proxy; any mismatch asks first. Answering No exits before the refresh.
-            If proxystring = outstring Then
-                ProxyTableAdapter.SetProxy("", instring)
-                statusLabel.Text = "Proxy added, Player: " & instring & " Proxy: " & outstring
+            If strCurrentProxy = strSelectedProxy Then
+                ProxyTableAdapter.SetProxy("", strPlayer)
+                statusLabel.Text = "Proxy added, Player: " & strPlayer & " Proxy: " & strSelectedProxy
             Else
-                proxyMsg = MsgBox("Current Proxy is " & proxystring & " and selected Proxy is " & outstring & ". Do you still want to continue?", vbYesNo, "Proxy Mismatch")
+                proxyMsg = MsgBox("Current Proxy is " & strCurrentProxy & " and selected Proxy is " & strSelectedProxy & ". Do you still want to continue?", vbYesNo, "Proxy Mismatch")
                 If proxyMsg = vbYes Then
-                    ProxyTableAdapter.SetProxy(Nothing, instring)
-                    statusLabel.Text = "Proxy added, Player: " & instring & " Proxy: " & outstring
+                    ProxyTableAdapter.SetProxy(Nothing, strPlayer)
+                    statusLabel.Text = "Proxy added, Player: " & strPlayer & " Proxy: " & strSelectedProxy
                 Else
                     statusLabel.Text = "Unproxy failed!"
                     Exit Sub
@@ -634,20 +634,20 @@ Public Class frmMain
             ' Before the player is deleted, their vote is taken off every votee's list and that
             ' votee's count drops by one. Otherwise deleted names would keep counting toward a
             ' lynch.
-            For Each NewCountPosition As String In lbVoter.Items
-                strVoteQuant = mafiaTableAdapter.GetVoteQuantity(NewCountPosition)
+            For Each votee As String In lbVoter.Items
+                strVoteQuant = mafiaTableAdapter.GetVoteQuantity(votee)
                 If strVoteQuant <> "0" Then
-                    Dim strNewVotedBy As String = mafiaTableAdapter.GetVotedBy(NewCountPosition)
-                    strVotedArray = strNewVotedBy.Split(",")
+                    Dim strVotedBy As String = mafiaTableAdapter.GetVotedBy(votee)
+                    strVotedArray = strVotedBy.Split(",")
                     For ab As Integer = 0 To strVotedArray.Length - 1
                         strVotedArray(ab) = strVotedArray(ab).Trim
                     Next
                     If strVotedArray.Contains(strPlayerName) = True Then
                         If CType(strVoteQuant, Double) = 1 Then
-                            mafiaTableAdapter.ClearVotedBy(NewCountPosition)
-                            mafiaTableAdapter.ChangeVoteQuantity(0, NewCountPosition)
+                            mafiaTableAdapter.ClearVotedBy(votee)
+                            mafiaTableAdapter.ChangeVoteQuantity(0, votee)
                         Else
-                            mafiaTableAdapter.ClearVotedBy(NewCountPosition)
+                            mafiaTableAdapter.ClearVotedBy(votee)
                             strRet = ""
                             For Each player As String In strVotedArray
                                 If player <> strPlayerName And player <> "" Then
@@ -658,7 +658,7 @@ Public Class frmMain
                                     End If
                                 End If
                             Next
-                            mafiaTableAdapter.UpdateVote(CDbl(strVoteQuant) - 1, strRet, NewCountPosition)
+                            mafiaTableAdapter.UpdateVote(CDbl(strVoteQuant) - 1, strRet, votee)
                             statusLabel.Text = strPlayerName & " has been removed."
                         End If
                     End If
