@@ -35,7 +35,7 @@ public class Kernel
 
     private bool isNowRevalidating = false;
     private DispatcherTimer chatTimer;
-    private DispatcherTimer webSoсketTimer;
+    private DispatcherTimer webSocketTimer;
     private WebSocket websocket;
 
 
@@ -143,10 +143,10 @@ public class Kernel
         };
         chatTimer.Start();
 
-        webSoсketTimer = new DispatcherTimer();
-        webSoсketTimer.Interval = new TimeSpan(0, 0, 55);
-        webSoсketTimer.Tick += webSocketTimerTask;
-        webSoсketTimer.Start();
+        webSocketTimer = new DispatcherTimer();
+        webSocketTimer.Interval = new TimeSpan(0, 0, 55);
+        webSocketTimer.Tick += webSocketTimerTask;
+        webSocketTimer.Start();
         webSocketTimerTask(null, null);
 
         OnStart();
@@ -283,9 +283,9 @@ public class Kernel
             chatTimer.Stop();
         }
 
-        if (webSoсketTimer != null && webSoсketTimer.IsEnabled)
+        if (webSocketTimer != null && webSocketTimer.IsEnabled)
         {
-            webSoсketTimer.Stop();
+            webSocketTimer.Stop();
         }
 
         if (websocket != null && websocket.State == WebSocketState.Open)
