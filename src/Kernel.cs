@@ -220,11 +220,11 @@ public class Kernel
         {
             if ((string)json["room"] == roomId)
             {
-                string id;
+                string value;
                 string from = (string)json["from"];
                 bool to = (long)json["to"] > 0;
                 long messageId = (long)json["id"];
-                double messageTime = (double)(double)json["time"];
+                double messageTime = (double)json["time"];
                 string fromnick = (json["fromnick"] != null) ? (string)json["fromnick"] : "undefined";
                 string avatarUrl = null;
                 if (json["fromavtr"] != null)
@@ -239,26 +239,26 @@ public class Kernel
                 string tonick = "";
                 if (Convert.ToInt64(toid) != 0 && (json["tonick"] != null))
                 {
-                    id = (string)json["tonick"];
-                    if (!String.IsNullOrEmpty(id))
+                    value = (string)json["tonick"];
+                    if (!String.IsNullOrEmpty(value))
                     {
-                        tonick = "[B]" + id + "[/B], ";
+                        tonick = "[B]" + value + "[/B], ";
                     }
                 }
                 string evento = null;
                 if (json["data"] != null)
                 {
-                    id = (string)json["data"];
-                    if (!String.IsNullOrEmpty(id))
+                    value = (string)json["data"];
+                    if (!String.IsNullOrEmpty(value))
                     {
-                        JObject data = JObject.Parse(id);
+                        JObject data = JObject.Parse(value);
                         if (data != null && data["event"] != null)
                         {
                             evento = (string)data["event"];
                         }
                     }
                 }
-                ChatMessage cm = new ChatMessage(messageId, avatarUrl, fromnick, from, Math.Abs(Convert.ToInt64(toid)), to, messageTime, (tonick) + (string)json["text"]);
+                ChatMessage cm = new ChatMessage(messageId, avatarUrl, fromnick, from, Math.Abs(Convert.ToInt64(toid)), to, messageTime, tonick + (string)json["text"]);
                 // This runs on the socket's thread, the other uses of the queue on the UI thread.
                 lock (messagesQueue)
                 {
@@ -367,7 +367,6 @@ public class Kernel
         try
         {
             XElement xUsers = xDoc.Element("data").Element("users");
-            List<string> authors = new List<string>();
             string id;
             foreach (XElement user in xUsers.Elements("user"))
             {
@@ -382,7 +381,6 @@ public class Kernel
         XElement xMessages = xDoc.Element("data").Element("messages");
         if (xMessages != null)
         {
-            List<string> authors = new List<string>();
             foreach (XElement message in xMessages.Elements("message"))
             {
                 if ((string)message.Attribute("deleted") == "true")

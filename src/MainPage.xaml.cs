@@ -1,5 +1,3 @@
-#pragma warning disable 109
-#pragma warning restore 109
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -696,7 +694,7 @@ namespace Mafia
                 {
                     this.adBlock.Visibility = System.Windows.Visibility.Collapsed;
                     EasyTracker.GetTracker().SendEvent("advertisiment", "ad_clicked", "Ad clicked", 0);
-                    this.isolatedStorageSettings["advertisiment"] = (long)Utils.GetCurrentUnixTime() + (2 * 24 * 60 * 60);
+                    this.isolatedStorageSettings["advertisiment"] = Utils.GetCurrentUnixTime() + (2 * 24 * 60 * 60);
                     this.isolatedStorageSettings.Save();
                 });
                 this.adBlock.Children.Add(ad);
