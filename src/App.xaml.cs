@@ -72,7 +72,7 @@ namespace Mafia
     public class ProtocolUriMapper : UriMapperBase
     {
         private const string LaunchUriParameter = "encodedLaunchUri=";
-        private const string Scheme = "brimerex-mafia:";
+        public const string Scheme = "brimerex-mafia:";
 
         public override Uri MapUri(Uri uri)
         {

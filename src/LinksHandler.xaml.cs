@@ -16,7 +16,7 @@ namespace Mafia {
             if (!close && NavigationContext.QueryString.ContainsKey("uri")) {
                 var url = NavigationContext.QueryString["uri"];
 
-                url = url.Substring(15);
+                url = url.Substring(ProtocolUriMapper.Scheme.Length);
                 if (!url.StartsWith("http://") && !url.StartsWith("https://")) {
                     var prefix = "http://wap.chat.chatsite.example";
                     if(!url.StartsWith("/")) {
